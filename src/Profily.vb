@@ -32,7 +32,7 @@ Public Class Profily
             ' The path box is filled only when the value is listed. Otherwise it keeps the path of
             ' the previously selected profile.
             If OtevriRegistr.GetValueNames(i) = "Slozka_Dat" Then
-                txt_cestaprofilu.Text = CStr(OtevriRegistr.GetValue("Slozka_dat"))
+                txt_cestaprofilu.Text = CStr(OtevriRegistr.GetValue("Slozka_Dat"))
             End If
         Next
         OtevriRegistr.Close()
