@@ -21,12 +21,14 @@ Public Module Ukazka
                 Hnizdo(cesta(0)).DeleteSubKeyTree(cesta(1), False)
             ElseIf radek.StartsWith("[") Then
                 Dim cesta() As String = radek.Trim("["c, "]"c).Split(New Char() {"\"c}, 2)
+                If klic IsNot Nothing Then klic.Close()
                 klic = Hnizdo(cesta(0)).CreateSubKey(cesta(1))
             ElseIf radek.StartsWith("""") Then
                 Dim hodnota() As String = radek.Split(New String() {"""="""}, 2, StringSplitOptions.None)
                 klic.SetValue(hodnota(0).Substring(1), hodnota(1).Substring(0, hodnota(1).Length - 1))
             End If
         Next
+        klic.Close()
         If IO.Directory.Exists(slozka) Then IO.Directory.Delete(slozka, True)
         Dim zdroj As String = IO.Path.Combine(vedle, "soubory")
         For Each soubor As String In IO.Directory.GetFiles(zdroj, "*", IO.SearchOption.AllDirectories)
