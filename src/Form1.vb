@@ -802,9 +802,9 @@ Chyba:
         ExeStart = """" & CestaAccess & "\MSACCESS.EXE"" """ & CestaVario & "\" & cestaModulu & """ /wrkgrp """ & DatovaSlozka & "\Vario.mdw"" /user """ & cmb_uzivatel.Text & """ /pwd """ & txt_heslo.Text & """"
 
         If chb_run_time.Checked = False Then
-            Process.Start("""" & CestaAccess & "\MSACCESS.EXE""", """" & CestaVario & "\" & cestaModulu & """ /wrkgrp """ & DatovaSlozka & "\Vario.mdw"" /user """ & cmb_uzivatel.Text & """ /pwd """ & txt_heslo.Text & """ /profile " & Replace(cmb_uzivatel.Text, " ", "_"))
+            Process.Start(CestaAccess & "\MSACCESS.EXE", """" & CestaVario & "\" & cestaModulu & """ /wrkgrp """ & DatovaSlozka & "\Vario.mdw"" /user """ & cmb_uzivatel.Text & """ /pwd """ & txt_heslo.Text & """ /profile " & Replace(cmb_uzivatel.Text, " ", "_"))
         Else
-            Process.Start("""" & CestaAccess & "\MSACCESS.EXE""", """" & CestaVario & "\" & cestaModulu & """" & "/runtime /wrkgrp """ & DatovaSlozka & "\Vario.mdw"" /user """ & cmb_uzivatel.Text & """ /pwd """ & txt_heslo.Text & """ /profile " & Replace(cmb_uzivatel.Text, " ", "_"))
+            Process.Start(CestaAccess & "\MSACCESS.EXE", """" & CestaVario & "\" & cestaModulu & """" & " /runtime /wrkgrp """ & DatovaSlozka & "\Vario.mdw"" /user """ & cmb_uzivatel.Text & """ /pwd """ & txt_heslo.Text & """ /profile " & Replace(cmb_uzivatel.Text, " ", "_"))
 
         End If
 

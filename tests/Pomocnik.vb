@@ -24,15 +24,7 @@ Public MustInherit Class Pomocnik
     <SetUp> Public Sub PripravUkazku()
         Zpravy.Clear()
         Odpoved = DialogResult.Yes
-        ' Mono keeps one handler for each spelling of a key's path (doubled or trailing
-        ' backslashes) and never reloads it: written out and dropped, the test reads the disk.
-        Dim obsluhy As Type = GetType(RegistryKey).Assembly.GetType("Microsoft.Win32.KeyHandler")
-        Dim podleSlozky As Hashtable = obsluhy.GetField("dir_to_handler", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
-        For Each obsluha As Object In podleSlozky.Values
-            obsluhy.GetMethod("Flush").Invoke(obsluha, Nothing)
-        Next
-        podleSlozky.Clear()
-        CType(obsluhy.GetField("key_to_handler", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Hashtable).Clear()
+        NactiRegistrZDisku()
         Ukazka.Ukazka.Priprav(Slozka)
         Casovac = New Timer With {.Interval = 20}
         Casovac.Start()
@@ -44,6 +36,20 @@ Public MustInherit Class Pomocnik
             okno.Dispose()
         Next
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Mono keeps one handler for each spelling of a key's path (doubled or trailing backslashes)
+    ''' and never reloads it: all are written out and dropped, and the next read comes from disk.
+    ''' </summary>
+    Private Shared Sub NactiRegistrZDisku()
+        Dim obsluhy As Type = GetType(RegistryKey).Assembly.GetType("Microsoft.Win32.KeyHandler")
+        Dim podleSlozky As Hashtable = obsluhy.GetField("dir_to_handler", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        For Each obsluha As Object In podleSlozky.Values
+            obsluhy.GetMethod("Flush").Invoke(obsluha, Nothing)
+        Next
+        podleSlozky.Clear()
+        CType(obsluhy.GetField("key_to_handler", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Hashtable).Clear()
     End Sub
 
     Private Sub Casovac_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Casovac.Tick
@@ -80,6 +86,7 @@ Public MustInherit Class Pomocnik
     End Sub
 
     Protected Shared Function Hodnota(ByVal klic As RegistryKey, ByVal cesta As String, ByVal nazev As String) As Object
+        NactiRegistrZDisku()
         Using otevreny As RegistryKey = klic.OpenSubKey(cesta)
             Return If(otevreny Is Nothing, Nothing, otevreny.GetValue(nazev))
         End Using

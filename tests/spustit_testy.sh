@@ -6,7 +6,7 @@ cd "$(dirname "$0")"
 dotnet build Vario_start.Tests.vbproj -v q -nologo
 konzole="${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
 prostredi=$(mktemp -d)
-export MONO_REGISTRY_PATH="$prostredi/registry" HOME="$prostredi/home" MONO_IOMAP=all
+export MONO_REGISTRY_PATH="$prostredi/registry" HOME="$prostredi/home" MONO_IOMAP=all PATH="$PWD/../stubs:$PATH"
 spust() { if [ -n "$DISPLAY" ]; then "$@"; else xvfb-run -a "$@"; fi; }
 spust mono "$konzole" bin/Debug/net48/Vario_start.Tests.dll --result="$prostredi/vysledky.xml" "$@" || true
 python3 - "$prostredi/vysledky.xml" <<'PY'
