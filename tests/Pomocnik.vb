@@ -77,13 +77,13 @@ Public MustInherit Class Pomocnik
         Return seznam.Items.Cast(Of Object).Select(Function(polozka) CStr(polozka)).ToArray()
     End Function
 
-    Protected Shared Sub Sql(ByVal soubor As String, ByVal prikaz As String)
+    Protected Shared Function Sql(ByVal soubor As String, ByVal prikaz As String) As Object
         Using spojeni As New SqliteConnection("Data Source=" & soubor), dotaz As SqliteCommand = spojeni.CreateCommand()
             spojeni.Open()
             dotaz.CommandText = prikaz
-            dotaz.ExecuteNonQuery()
+            Return dotaz.ExecuteScalar()
         End Using
-    End Sub
+    End Function
 
     Protected Shared Function Hodnota(ByVal klic As RegistryKey, ByVal cesta As String, ByVal nazev As String) As Object
         NactiRegistrZDisku()

@@ -86,10 +86,7 @@ Public Class SpusteniModulu
         Sql(Objednavky, "UPDATE Verze SET Verze = " & verze & "; CREATE TABLE Puvodni (x)")
         Spust("jan", "sklad")
         Assert.That(Zpravy, [Is].Empty)
-        Using spojeni As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Objednavky), dotaz As New Mono.Data.Sqlite.SqliteCommand("SELECT count(*) FROM sqlite_master WHERE name = 'Puvodni'", spojeni)
-            spojeni.Open()
-            Assert.That(CLng(dotaz.ExecuteScalar()) = 1, [Is].EqualTo(zustane))
-        End Using
+        Assert.That(CLng(Sql(Objednavky, "SELECT count(*) FROM sqlite_master WHERE name = 'Puvodni'")) = 1, [Is].EqualTo(zustane))
     End Sub
 
     <Test> Public Sub NeregistrovanyUdalostniDoplnekHlasi()
