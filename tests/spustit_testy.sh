@@ -8,7 +8,7 @@ konzole="${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.16.3/too
 prostredi=$(mktemp -d)
 export MONO_REGISTRY_PATH="$prostredi/registry" HOME="$prostredi/home" MONO_IOMAP=all PATH="$PWD/../stubs:$PATH"
 spust() { if [ -n "$DISPLAY" ]; then "$@"; else xvfb-run -a "$@"; fi; }
-spust mono "$konzole" bin/Debug/net48/Vario_start.Tests.dll --result="$prostredi/vysledky.xml" "$@" || true
+spust mono "$konzole" bin/Debug/net48/Vario_start.Tests.dll --inprocess --result="$prostredi/vysledky.xml" "$@" || true
 python3 - "$prostredi/vysledky.xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
 run = ET.parse(sys.argv[1]).getroot()
