@@ -116,7 +116,7 @@ Konec:
         ExistujeCestaRegistru = False
         Dim JeKey As Long
         For JeKey = 0 To pocetpodklicu - 1
-            If OtevriPodklic.GetSubKeyNames(JeKey) = Klic Then ExistujeCestaRegistru = True
+            If StrComp(OtevriPodklic.GetSubKeyNames(JeKey), Klic, CompareMethod.Text) = 0 Then ExistujeCestaRegistru = True
         Next
         Exit Function
 

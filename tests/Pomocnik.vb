@@ -42,7 +42,7 @@ Public MustInherit Class Pomocnik
     ''' Mono keeps one handler for each spelling of a key's path (doubled or trailing backslashes)
     ''' and never reloads it: all are written out and dropped, and the next read comes from disk.
     ''' </summary>
-    Private Shared Sub NactiRegistrZDisku()
+    Protected Shared Sub NactiRegistrZDisku()
         Dim obsluhy As Type = GetType(RegistryKey).Assembly.GetType("Microsoft.Win32.KeyHandler")
         Dim podleSlozky As Hashtable = obsluhy.GetField("dir_to_handler", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
         For Each obsluha As Object In podleSlozky.Values

@@ -79,6 +79,15 @@ Public Class SpusteniModulu
         Assert.That(IO.File.Exists(Objednavky), [Is].False)
     End Sub
 
+    <Test> Public Sub DalsiStartBezDoplnkuNahradiKopiiUzivatele()
+        Spust("jan", "sklad")
+        NactiRegistrZDisku() ' the next start is a new process
+        Otevri()
+        Okno.chb_bez_doplnku.Checked = True
+        Spust("jan", "sklad")
+        Assert.That(Podklice("Software\Altus\Vario\Jan_Novák\Menu Add-Ins"), [Is].EquivalentTo({"správce databáze", "správce doplňků", "správce filtrů", "správce licencí", "správce sestav"}))
+    End Sub
+
     <TestCase(2, True)>
     <TestCase(1, False)>
     Public Sub DoplnekSeZBankyKopirujeJenPriJineVerzi(ByVal verze As Integer, ByVal zustane As Boolean)
