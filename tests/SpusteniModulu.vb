@@ -6,6 +6,8 @@ Public Class SpusteniModulu
 
     Private Shared ReadOnly Access As String = IO.Path.Combine(Slozka, "Office11", "MSACCESS.EXE.txt")
     Private Shared ReadOnly Objednavky As String = IO.Path.Combine(Aplikace, "objednavky.mda")
+    ''' <summary>What Menu Add-Ins holds without the add-ins.</summary>
+    Private Shared ReadOnly Standardni As String() = {"správce databáze", "správce doplňků", "správce filtrů", "správce licencí", "správce sestav"}
 
     ''' <summary>Logs in as a user does and waits for what the stand-in was started with.</summary>
     Private Function Spust(ByVal heslo As String, ByVal modul As String) As String()
@@ -75,7 +77,7 @@ Public Class SpusteniModulu
         Otevri()
         Okno.chb_bez_doplnku.Checked = True
         Assert.That(Spust("jan", "sklad"), [Is].Not.Null)
-        Assert.That(Podklice(Vario11 & "\Menu Add-Ins"), [Is].EquivalentTo({"správce databáze", "správce doplňků", "správce filtrů", "správce licencí", "správce sestav"}))
+        Assert.That(Podklice(Vario11 & "\Menu Add-Ins"), [Is].EquivalentTo(Standardni))
         Assert.That(IO.File.Exists(Objednavky), [Is].False)
     End Sub
 
@@ -85,7 +87,7 @@ Public Class SpusteniModulu
         Otevri()
         Okno.chb_bez_doplnku.Checked = True
         Spust("jan", "sklad")
-        Assert.That(Podklice("Software\Altus\Vario\Jan_Novák\Menu Add-Ins"), [Is].EquivalentTo({"správce databáze", "správce doplňků", "správce filtrů", "správce licencí", "správce sestav"}))
+        Assert.That(Podklice("Software\Altus\Vario\Jan_Novák\Menu Add-Ins"), [Is].EquivalentTo(Standardni))
     End Sub
 
     <TestCase(2, True)>
