@@ -33,6 +33,7 @@ Public Class Form1
             Case "neni_Vario"
                 MsgBox("Je mi líto, ale na tomto počítači není nainstalováno Vario", MsgBoxStyle.Exclamation)
                 Application.Exit()
+                Exit Sub
 
             Case "nema"
                 MsgBox("Aktuálně přihlášený uživatel nemá právo zápisu do registru - tento spouštěč se bude chovat jako standardní program pro spuštění Varia.", MsgBoxStyle.Exclamation)
@@ -138,6 +139,7 @@ Public Class Form1
 
             cmb_uzivatel.Items.Add((dtr_sql_vystup.Item(0)))
         Loop
+        dtr_sql_vystup.Close()
 
         sql_prikaz = Nothing
 
@@ -220,6 +222,7 @@ Public Class Form1
                 cmb_firma.Items.Add((dtr_sql_vystupFirmy.Item(0)))
             End If
         Loop
+        dtr_sql_vystupFirmy.Close()
 
         sql_prikaz = Nothing
 
@@ -319,7 +322,7 @@ Chyba:
 
         VerzeVarioData = CLng(objRIniFile.ToString)
 
-        GetPrivateProfileString("Vario", "Stop", "0", objRIniFile, 255, DatovaSlozka & "\vario.ini")
+        GetPrivateProfileString("Vario", "Stop", "", objRIniFile, 255, DatovaSlozka & "\vario.ini")
 
         ParametrStop = objRIniFile.ToString
 
@@ -408,6 +411,8 @@ Chyba:
         Dim pocetModulu As Integer
         Dim klicPrenosu As Microsoft.Win32.RegistryKey
         Dim Zalohovat As Boolean
+
+        If PravoZapisuDoRegistru = False Then Exit Sub
 
         poz_klic_start_puvodni = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly", False)
         poz_klic_Vario_11 = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0", True)
@@ -742,7 +747,7 @@ Chyba:
         End If
 
         If ExistujeCestaRegistru("HKLM", "Software\Microsoft\Office\10.0\Access\Profiles", Replace(cmb_uzivatel.Text, " ", "_")) Then
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\11.0\\Access\\Profiles", True)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\10.0\\Access\\Profiles", True)
 
             poz_klic.DeleteValue(Replace(cmb_uzivatel.Text, " ", "_"))
 
@@ -750,7 +755,7 @@ Chyba:
         End If
 
         If ExistujeCestaRegistru("HKLM", "Software\Microsoft\Office\9.0\Access\Profiles", Replace(cmb_uzivatel.Text, " ", "_")) Then
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\11.0\\Access\\Profiles", True)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\9.0\\Access\\Profiles", True)
 
             poz_klic.DeleteValue(Replace(cmb_uzivatel.Text, " ", "_"))
 
@@ -1009,7 +1014,7 @@ Chyba:
 
         puvodni_verze_soubor = "neni"
 
-        On Error GoTo dalsiCast3
+        On Error GoTo dalsiCast1
 
         If File.Exists(CestaVario & "\dk_StartUp.mda") = False Then
 
@@ -1038,17 +1043,18 @@ Chyba:
                     puvodni_verze_soubor = "neni"
                     dtr_sql_vystup_app.Close()
                     objConnection.Close()
-                    GoTo dalsiCast3    '//ochrana proti spuštění více db kvůli konci v IF
+                    Exit Do    '//ochrana proti spuštění více db kvůli konci v IF
                 End If
             Loop
             dtr_sql_vystup_app.Close()
             objConnection.Close()
 
+dalsiCast1:
             If File.Exists(SlozkaDoplnku & "\dk_StartUp.mda") = True Then
                 On Error Resume Next
                 objConnection.Close()
 
-                On Error GoTo dalsiCast2000
+                On Error GoTo dalsiCast1000
 
 
                 objConnection.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source= " & _
@@ -1069,7 +1075,7 @@ Chyba:
                         soubor = "neni"
                         dtr_sql_vystup_app.Close()
                         objConnection.Close()
-                        GoTo dalsiCast2000    '//ochrana proti spuštění více db kvůli konci v IF
+                        Exit Do    '//ochrana proti spuštění více db kvůli konci v IF
                     End If
                 Loop
                 dtr_sql_vystup_app.Close()
@@ -1080,6 +1086,7 @@ Chyba:
 
         End If
 
+dalsiCast1000:
         If soubor <> puvodni_verze_soubor And soubor <> "0" Then
 
             If File.Exists(SlozkaDoplnku & "\dk_StartUp.mda") = True And File.Exists(CestaVario & "\dk_StartUp.mda") = True Then
@@ -1094,7 +1101,7 @@ Chyba:
 
         puvodni_verze_soubor = "neni"
 
-        On Error GoTo dalsiCast3
+        On Error GoTo dalsiCast2
 
         If File.Exists(CestaVario & "\park.mda") = False Then
 
@@ -1131,11 +1138,12 @@ Chyba:
             dtr_sql_vystup_app.Close()
             objConnection.Close()
 
+dalsiCast2:
             If File.Exists(SlozkaDoplnku & "\park.mda") = True Then
                 On Error Resume Next
                 objConnection.Close()
 
-                On Error GoTo dalsiCast2000
+                On Error GoTo dalsiCast2001
 
                 objConnection.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source= " & _
                  SlozkaDoplnku & "\park.mda;Persist Security Info=False;Jet OLEDB:System database=" & _
@@ -1155,7 +1163,7 @@ Chyba:
                         soubor = "0" & "neni"
                         dtr_sql_vystup_app.Close()
                         objConnection.Close()
-                        GoTo dalsiCast2000    '//ochrana proti spuštění více db kvůli konci v IF
+                        Exit Do    '//ochrana proti spuštění více db kvůli konci v IF
                     End If
                 Loop
                 dtr_sql_vystup_app.Close()
@@ -1166,6 +1174,7 @@ Chyba:
 
         End If
 
+dalsiCast2001:
         If soubor <> puvodni_verze_soubor And soubor <> "0" Then
 
             If File.Exists(SlozkaDoplnku & "\park.mda") = True And File.Exists(CestaVario & "\park.mda") = True Then
@@ -1190,6 +1199,8 @@ Chyba:
             lbl_aktualizace.Text = "Obnovuji doplněk " & dtr_sql_vystup.Item("Doplnek")
 
             puvodni_verze_soubor = "neni"
+            eof_referencename = False
+            aplikace_udalostni = False
 
             On Error GoTo dalsiCast3
 
@@ -1421,6 +1432,7 @@ dalsiCast2000:
 
 
                 Loop
+                dtr_sql_vystup_app.Close()
 
             Else
 
@@ -1718,6 +1730,7 @@ Chyba:
             End If
             poz_klic.Close()
         Loop
+        selectDataReader.Close()
 
     End Function
 

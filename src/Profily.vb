@@ -24,6 +24,7 @@ Public Class Profily
         For i As Integer = 0 To OtevriRegistry.GetSubKeyNames.Length - 1
             lsb_profily.Items.Add(OtevriRegistry.GetSubKeyNames(i))
         Next
+        OtevriRegistry.Close()
     End Sub
 
     Private Sub lsb_profily_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lsb_profily.SelectedIndexChanged
@@ -43,20 +44,25 @@ Public Class Profily
 
     ''' <summary>
     ''' If the name is unchanged, the path is updated in place. If the name changed, a new key is
-    ''' built and then the old one is removed.
+    ''' built and then the old one is removed. An empty name, or the name of another listed profile in
+    ''' any case, is refused with a message.
     ''' </summary>
     Private Sub btn_opravit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_opravit.Click
-        If txt_nazevprofilu.Text = lsb_profily.Text Then
+        If txt_nazevprofilu.Text = "" Then
+            MsgBox("Je mi líto, ale nemáte zadaný název profilu.", MsgBoxStyle.Exclamation)
+        ElseIf txt_nazevprofilu.Text = lsb_profily.Text Then
 
             Dim OtevriRegistr As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Profily\" & lsb_profily.Text, True)
             OtevriRegistr.SetValue("Slozka_Dat", txt_cestaprofilu.Text)
             OtevriRegistr.Close()
 
+        ElseIf lsb_profily.FindStringExact(txt_nazevprofilu.Text) >= 0 Then
+            MsgBox("Profil s tímto názvem již existuje, nelze na něj přejmenovat.", MsgBoxStyle.Exclamation)
         Else
             ' Keeps pomString pointing at the profile when the renamed one was the current one.
             If lsb_profily.Text = verejne.pomString Then verejne.pomString = txt_nazevprofilu.Text
             Dim OtevriRegistr As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Profily", True)
-            OtevriRegistr.CreateSubKey(txt_nazevprofilu.Text)
+            OtevriRegistr.CreateSubKey(txt_nazevprofilu.Text).Close()
             OtevriRegistr.Close()
 
             ' The new key gets its path before the old tree is deleted, so a failure in between
@@ -108,7 +114,7 @@ Public Class Profily
                 ' The folder counts as a profile folder only if it holds vario.mdw.
                 If System.IO.File.Exists(txt_cestaprofilu.Text & "\vario.mdw") Then
                     OtevriRegistr = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Profily", True)
-                    OtevriRegistr.CreateSubKey(txt_nazevprofilu.Text)
+                    OtevriRegistr.CreateSubKey(txt_nazevprofilu.Text).Close()
                     OtevriRegistr.Close()
 
                     OtevriRegistr = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Profily\" & txt_nazevprofilu.Text, True)
@@ -132,7 +138,7 @@ Public Class Profily
         Dim OtevriRegistry As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Profily", False)
 
         For i As Integer = 0 To OtevriRegistry.GetSubKeyNames.Length - 1
-            If OtevriRegistry.GetSubKeyNames(i) = txt_nazevprofilu.Text Then
+            If StrComp(OtevriRegistry.GetSubKeyNames(i), txt_nazevprofilu.Text, CompareMethod.Text) = 0 Then
                 ExistujeProfil = True
             End If
         Next

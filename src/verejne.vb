@@ -64,10 +64,12 @@ Module verejne
         Dim regTestKey As Microsoft.Win32.RegistryKey
         regTestKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Altus\Vario", True)
         If regTestKey Is Nothing Then Return "neni_Vario"
-        regTestKey.CreateSubKey("PARK_testovaci") 'zkousim, jestli mám do registru zapisovat
+        regTestKey.CreateSubKey("PARK_testovaci").Close() 'zkousim, jestli mám do registru zapisovat
         regTestKey.DeleteSubKey("PARK_testovaci") 'pokud mam tak muzu
+        regTestKey.Close()
         Return "ma"
 Konec:
+        If regTestKey IsNot Nothing Then regTestKey.Close()
         Return "nema"
     End Function
 
@@ -81,17 +83,20 @@ Konec:
 
         If soft Is Nothing Then ' nemas klice pro existenci konfiguraci server-logon
             soft = Registry.CurrentUser.OpenSubKey("SOFTWARE", True)
+            If soft IsNot Nothing Then soft.Close()
             ' CreateSubKey also creates any missing parent keys.
             soft = Registry.CurrentUser.CreateSubKey("SOFTWARE\Zalvivo\Oblania") 'preventivni opaka
             soft.SetValue("ServerName", "")
             soft.SetValue("UserName", "")
             soft.SetValue("Remember", "")
         Else ' existujes
+            soft.Close()
             soft = Registry.CurrentUser.OpenSubKey("SOFTWARE\Zalvivo\Oblania", True)
             soft.SetValue("ServerName", "")
             soft.SetValue("UserName", "")
             soft.SetValue("Remember", "")
         End If
+        soft.Close()
     End Sub
 
     ''' <summary>
@@ -118,6 +123,7 @@ Konec:
         For JeKey = 0 To pocetpodklicu - 1
             If StrComp(OtevriPodklic.GetSubKeyNames(JeKey), Klic, CompareMethod.Text) = 0 Then ExistujeCestaRegistru = True
         Next
+        OtevriPodklic.Close()
         Exit Function
 
     End Function
@@ -148,6 +154,8 @@ Konec:
         ' Copy the SubTree.
 
         RecurseCopyKey(sourceKey, destinationKey)
+        sourceKey.Close()
+        destinationKey.Close()
         Return True
 
     End Function
@@ -174,6 +182,8 @@ Konec:
             Dim mySourceSubKey As Microsoft.Win32.RegistryKey = sourceKey.OpenSubKey(sourceSubKeyName)
             Dim myDestSubKey As Microsoft.Win32.RegistryKey = destinationKey.CreateSubKey(sourceSubKeyName)
             RecurseCopyKey(mySourceSubKey, myDestSubKey)
+            mySourceSubKey.Close()
+            myDestSubKey.Close()
         Next sourceSubKeyName
 
     End Sub
@@ -186,6 +196,7 @@ Konec:
         Dim OtevriRegistr As Microsoft.Win32.RegistryKey
         OtevriRegistr = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(Odkud, True)
         CopyKey(OtevriRegistr, ZdrojovyKlic, CilovyKlic)
+        OtevriRegistr.Close()
 
     End Sub
 

@@ -26,8 +26,22 @@ Public Class PraceSProfily
         Assert.That(Zpravy, [Is].Empty)
     End Sub
 
+    <TestCase("Archiv", "již existuje")>
+    <TestCase("", "nemáte zadaný název profilu")>
+    Public Sub PrejmenovaniNaJinyProfilNeboBezNazvuSeOdmitne(ByVal nazev As String, ByVal zprava As String)
+        Dim profily As New Profily
+        profily.Show()
+        profily.lsb_profily.SelectedItem = "hlavni"
+        profily.txt_nazevprofilu.Text = nazev
+        profily.btn_opravit.PerformClick()
+        Assert.That(Zpravy, Has.One.Contains(zprava))
+        Assert.That(profily.lsb_profily.Items, [Is].EquivalentTo({"archiv", "hlavni"}))
+        Assert.That(Hodnota(Registry.LocalMachine, Vario11 & "\Profily\archiv", "Slozka_Dat"), [Is].EqualTo(Slozka & "/Archiv"))
+        Assert.That(Hodnota(Registry.LocalMachine, Vario11 & "\Profily", "Slozka_Dat"), [Is].Null)
+    End Sub
+
     <TestCase("", DialogResult.Yes, "nemáte zadaný název profilu")>
-    <TestCase("archiv", DialogResult.Yes, "již existuje")>
+    <TestCase("Archiv", DialogResult.Yes, "již existuje")>
     <TestCase("novy", DialogResult.Yes, "není složkou Varia")>
     <TestCase("novy", DialogResult.No, "Opravdu chcete založit nový profil")>
     Public Sub NovyProfilSeNezalozi(ByVal nazev As String, ByVal naDotaz As DialogResult, ByVal zprava As String)

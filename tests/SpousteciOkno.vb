@@ -5,6 +5,7 @@ Public Class SpousteciOkno
     Inherits Pomocnik
 
     <Test> Public Sub OtevreniNabidneProfilyUzivateleFirmyAModulyUkazky()
+        IO.File.WriteAllText(IO.Path.Combine(Data, "vario.ini"), "[Vario]" & vbCrLf & "Release=100" & vbCrLf)
         Otevri()
         Assert.That(Okno.Text, Does.StartWith("Vario - spuštění modulu, v. 1.0"))
         Assert.That(PravoZapisuDoRegistru, [Is].True)
@@ -19,6 +20,7 @@ Public Class SpousteciOkno
         Assert.That(Okno.cmb_modul.Text, [Is].EqualTo("sklad"))
         Assert.That(Hodnota(Registry.LocalMachine, Vario11 & "\Moduly_ZALOHA\mzdy", "Aplikace"), [Is].EqualTo("mzdy.mde"))
         Assert.That(Zpravy, [Is].Empty)
+        Assert.That(Okno.btn_start.Enabled, [Is].True)
     End Sub
 
     <TestCase(True, False, New String() {"Alfa s.r.o.", "Beta a.s."}, New String() {"ucetnictvi", "sklad"})>
@@ -51,9 +53,12 @@ Public Class SpousteciOkno
     <Test> Public Sub BezPravaZapisuVarovaniAOknoSeOtevre()
         ' A file where the test subkey would go makes its creation fail.
         IO.File.WriteAllText(IO.Path.Combine(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "LocalMachine", "software", "altus", "vario", "park_testovaci"), "")
+        ' The backup of an earlier start, which the launcher then only reads.
+        Nastav(Registry.LocalMachine, Vario11 & "\Moduly_ZALOHA\sklad", "Aplikace", "sklad.mde")
         Otevri()
-        Assert.That(Zpravy, Has.Some.Contains("nemá právo zápisu do registru"))
+        Assert.That(Zpravy, [Is].EqualTo({"Aktuálně přihlášený uživatel nemá právo zápisu do registru - tento spouštěč se bude chovat jako standardní program pro spuštění Varia."}))
         Assert.That(PravoZapisuDoRegistru, [Is].False)
+        Assert.That(Polozky(Okno.cmb_modul), [Is].EqualTo({"sklad"}))
         Assert.That(Okno.cmb_modul.Text, [Is].EqualTo("sklad"))
     End Sub
 

@@ -100,6 +100,24 @@ Public Class SpusteniModulu
         Assert.That(CLng(Sql(Objednavky, "SELECT count(*) FROM sqlite_master WHERE name = 'Puvodni'")) = 1, [Is].EqualTo(zustane))
     End Sub
 
+    ''' <summary>
+    ''' What an earlier add-in's file leaves behind (an installed StartUp add-in with two versions or
+    ''' that is no database, an installed add-in kept as a reference) does not keep a later add-in
+    ''' from being installed.
+    ''' </summary>
+    <TestCase("dk_StartUp.mda", "INSERT INTO Verze VALUES (1)")>
+    <TestCase("dk_StartUp.mda", "")>
+    <TestCase("objednavky.mda", "UPDATE Verze SET ReferenceName = 1")>
+    Public Sub DalsiDoplnekSeInstalujeBezOhleduNaPredchozi(ByVal soubor As String, ByVal prikaz As String)
+        IO.File.Copy(IO.Path.Combine(Slozka, "Doplnky", soubor), IO.Path.Combine(Aplikace, soubor), True)
+        If prikaz = "" Then IO.File.WriteAllText(IO.Path.Combine(Aplikace, soubor), "poškozený soubor") Else Sql(IO.Path.Combine(Aplikace, soubor), prikaz)
+        IO.File.Copy(IO.Path.Combine(Slozka, "Doplnky", "objednavky.mda"), IO.Path.Combine(Slozka, "Doplnky", "faktury.mda"))
+        Sql(StartUpData, "INSERT INTO Doplnky VALUES ('Faktury', 'faktury.mda', '<<vše>>', '<<vše>>', '<<vše>>', 0)")
+        Spust("jan", "sklad")
+        Assert.That(Zpravy, [Is].Empty)
+        Assert.That(IO.File.Exists(IO.Path.Combine(Aplikace, "faktury.mda")), [Is].True)
+    End Sub
+
     <Test> Public Sub NeregistrovanyUdalostniDoplnekHlasi()
         Sql(StartUpData, "INSERT INTO Doplnky VALUES ('Události', 'udalosti.mda', 'Jan Novák', '<<vše>>', '<<vše>>', 1)")
         Assert.That(Spust("jan", "sklad"), [Is].Not.Null)
