@@ -82,7 +82,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub ComboBox2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmb_firma.SelectedIndexChanged
+    Private Sub cmb_firma_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmb_firma.SelectedIndexChanged
 
         NaplnModulyUzivatele(True)
 
@@ -410,7 +410,7 @@ Chyba:
         Dim poz_klic_zaloha As Microsoft.Win32.RegistryKey
         Dim pocetModulu As Integer
         Dim klicPrenosu As Microsoft.Win32.RegistryKey
-        Dim Zalohovat As Boolean
+        Dim ZalohaExistuje As Boolean
 
         If PravoZapisuDoRegistru = False Then Exit Sub
 
@@ -419,15 +419,15 @@ Chyba:
 
         pocetModulu = poz_klic_Vario_11.SubKeyCount
 
-        Zalohovat = False
+        ZalohaExistuje = False
         For i = 0 To pocetModulu - 1
 
             If poz_klic_Vario_11.GetSubKeyNames(i) = "Moduly_ZALOHA" Then
-                Zalohovat = True
+                ZalohaExistuje = True
             End If
         Next
 
-        If Zalohovat = True Then
+        If ZalohaExistuje = True Then
 
         Else
             poz_klic_Vario_11.CreateSubKey("Moduly_ZALOHA")
@@ -683,7 +683,7 @@ Chyba:
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_start.Click
+    Private Sub btn_start_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_start.Click
 
         On Error Resume Next
 
@@ -829,7 +829,7 @@ Chyba:
         On Error GoTo Chyba
 
         Dim podminkaAktualizace_uzivatel, poslednaAktualizacProVsechny, puvodni_verze_soubor As String
-        Dim soubor As String
+        Dim nova_verze_soubor As String
         Dim sql_prikaz As OleDb.OleDbCommand
         Dim objConnection As OleDb.OleDbConnection
         Dim poz_klic, poz_klic_menu, poz_klic_2 As Microsoft.Win32.RegistryKey
@@ -844,12 +844,12 @@ Chyba:
         Dim eof_referencename_novy As Boolean
         Dim aplikace_udalostni As Boolean
         Dim podminkaAktualizace_uzivatel_boo As Boolean
-        Dim DoplnekLicenceVydnan As Boolean
-        Dim UserLicenceVydnan As Boolean
+        Dim MenuDoplnekZalozen As Boolean
+        Dim VarioDoplnekZalozen As Boolean
 
         objConnection = New OleDb.OleDbConnection
 
-        soubor = "0"
+        nova_verze_soubor = "0"
 
         poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0", True)
 
@@ -1070,9 +1070,9 @@ dalsiCast1:
 
                 Do While dtr_sql_vystup_app.Read()
                     i = i + 1
-                    soubor = dtr_sql_vystup_app.Item(0)
+                    nova_verze_soubor = dtr_sql_vystup_app.Item(0)
                     If i > 1 Then
-                        soubor = "neni"
+                        nova_verze_soubor = "neni"
                         dtr_sql_vystup_app.Close()
                         objConnection.Close()
                         Exit Do    '//ochrana proti spuštění více db kvůli konci v IF
@@ -1081,13 +1081,13 @@ dalsiCast1:
                 dtr_sql_vystup_app.Close()
                 objConnection.Close()
             Else
-                soubor = "0"
+                nova_verze_soubor = "0"
             End If
 
         End If
 
 dalsiCast1000:
-        If soubor <> puvodni_verze_soubor And soubor <> "0" Then
+        If nova_verze_soubor <> puvodni_verze_soubor And nova_verze_soubor <> "0" Then
 
             If File.Exists(SlozkaDoplnku & "\dk_StartUp.mda") = True And File.Exists(CestaVario & "\dk_StartUp.mda") = True Then
                 File.Copy(SlozkaDoplnku & "\dk_StartUp.mda", CestaVario & "\dk_StartUp.mda", True)
@@ -1105,7 +1105,7 @@ dalsiCast1000:
 
         If File.Exists(CestaVario & "\park.mda") = False Then
 
-            soubor = "0" & "neni"
+            nova_verze_soubor = "0" & "neni"
 
         Else
 
@@ -1158,9 +1158,9 @@ dalsiCast2:
 
                 Do While dtr_sql_vystup_app.Read()
                     i = i + 1
-                    soubor = dtr_sql_vystup_app.Item(0)
+                    nova_verze_soubor = dtr_sql_vystup_app.Item(0)
                     If i > 1 Then
-                        soubor = "0" & "neni"
+                        nova_verze_soubor = "0" & "neni"
                         dtr_sql_vystup_app.Close()
                         objConnection.Close()
                         Exit Do    '//ochrana proti spuštění více db kvůli konci v IF
@@ -1169,13 +1169,13 @@ dalsiCast2:
                 dtr_sql_vystup_app.Close()
                 objConnection.Close()
             Else
-                soubor = "0"
+                nova_verze_soubor = "0"
             End If
 
         End If
 
 dalsiCast2001:
-        If soubor <> puvodni_verze_soubor And soubor <> "0" Then
+        If nova_verze_soubor <> puvodni_verze_soubor And nova_verze_soubor <> "0" Then
 
             If File.Exists(SlozkaDoplnku & "\park.mda") = True And File.Exists(CestaVario & "\park.mda") = True Then
                 File.Copy(SlozkaDoplnku & "\park.mda", CestaVario & "\park.mda", True)
@@ -1248,7 +1248,7 @@ dalsiCast2001:
             End If
 dalsiCast3:
 
-            soubor = "neni"
+            nova_verze_soubor = "neni"
             On Error GoTo dalsiCast2000
 
 
@@ -1274,11 +1274,11 @@ dalsiCast3:
 
                 Do While dtr_sql_vystup_app.Read()
                     i = i + 1
-                    soubor = dtr_sql_vystup_app.Item(0)
+                    nova_verze_soubor = dtr_sql_vystup_app.Item(0)
                     eof_referencename_novy = CBool(dtr_sql_vystup_app.Item(1))
                     aplikace_udalostni = CBool(dtr_sql_vystup_app.Item(2))
                     If i > 1 Then
-                        soubor = "neni"
+                        nova_verze_soubor = "neni"
 
                         dtr_sql_vystup_app.Close()
                         objConnection.Close()
@@ -1294,11 +1294,11 @@ dalsiCast2000:
             If aplikace_udalostni = True Then eof_referencename = False
 
             If eof_referencename = True Then
-                soubor = "0"
+                nova_verze_soubor = "0"
                 puvodni_verze_soubor = "0"
             End If
 
-            If soubor <> "neni" Then
+            If nova_verze_soubor <> "neni" Then
 
                 If puvodni_verze_soubor = "neni" Then
 
@@ -1306,7 +1306,7 @@ dalsiCast2000:
 
                 End If
 
-                If CLng(soubor) <> CLng(puvodni_verze_soubor) Then
+                If CLng(nova_verze_soubor) <> CLng(puvodni_verze_soubor) Then
 
                     File.Copy(SlozkaDoplnku & "\" & dtr_sql_vystup.Item(1), CestaVario & "\" & dtr_sql_vystup.Item(1), True)
 
@@ -1356,8 +1356,8 @@ dalsiCast2000:
 
                 dtr_sql_vystup_app = sql_prikaz.ExecuteReader
 
-                DoplnekLicenceVydnan = False
-                UserLicenceVydnan = False
+                MenuDoplnekZalozen = False
+                VarioDoplnekZalozen = False
 
                 i = 0
 
@@ -1365,12 +1365,12 @@ dalsiCast2000:
                     i = i + 1
                     If InStr(dtr_sql_vystup_app.Item(0), "Menu Add-Ins", vbBinaryCompare) > 0 Then
 
-                        If DoplnekLicenceVydnan = False Then
+                        If MenuDoplnekZalozen = False Then
 
                             poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins", True)
                             poz_klic.CreateSubKey(dtr_sql_vystup.Item(0))
                             poz_klic.Close()
-                            DoplnekLicenceVydnan = True
+                            MenuDoplnekZalozen = True
 
                             '//zaloha registru
 
@@ -1396,13 +1396,13 @@ dalsiCast2000:
 
                     If InStr(dtr_sql_vystup_app.Item(0), "Vario Add-Ins", vbBinaryCompare) > 0 Then
 
-                        If UserLicenceVydnan = False Then
+                        If VarioDoplnekZalozen = False Then
 
                             poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins", True)
                             poz_klic.CreateSubKey(dtr_sql_vystup.Item(0))
                             poz_klic.Close()
 
-                            UserLicenceVydnan = True
+                            VarioDoplnekZalozen = True
                             poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins\\" & dtr_sql_vystup.Item(0), True)
                             poz_klic.SetValue("Library", CestaVario & "\" & dtr_sql_vystup.Item(1))
 
@@ -1414,7 +1414,7 @@ dalsiCast2000:
                             poz_klic.CreateSubKey(dtr_sql_vystup.Item(0))
                             poz_klic.Close()
 
-                            UserLicenceVydnan = True
+                            VarioDoplnekZalozen = True
 
                             poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins_ZALOHA\\" & dtr_sql_vystup.Item(0), True)
                             poz_klic.SetValue("Library", CestaVario & "\" & dtr_sql_vystup.Item(1))
@@ -1472,7 +1472,7 @@ Chyba:
         Dim poz_klic_zaloha, poz_klic_menu As Microsoft.Win32.RegistryKey
         Dim i, j, pocetPodklicu As Integer
         Dim poz_vario As Microsoft.Win32.RegistryKey
-        Dim Zalohovat As Boolean
+        Dim ZalohaExistuje As Boolean
 
 
         poz_klic_menu = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins", False)
@@ -1480,16 +1480,16 @@ Chyba:
 
         pocetPodklicu = poz_vario.SubKeyCount
 
-        Zalohovat = False
+        ZalohaExistuje = False
 
         For i = 0 To pocetPodklicu - 1
 
             If poz_vario.GetSubKeyNames(i) = "Menu Add-Ins_ZALOHA" Then
-                Zalohovat = True
+                ZalohaExistuje = True
             End If
         Next
 
-        If Zalohovat = True Then
+        If ZalohaExistuje = True Then
 
         Else
             poz_vario.CreateSubKey("Menu Add-Ins_ZALOHA")
@@ -1554,7 +1554,7 @@ Chyba:
         Dim pocetModulu As Integer
         Dim klicPrenosu As Microsoft.Win32.RegistryKey
         Dim poz_klic_modul As Microsoft.Win32.RegistryKey
-        Dim Zalohovat As Boolean
+        Dim ModulVNabidce As Boolean
         Dim j As Integer
 
 
@@ -1572,19 +1572,19 @@ Chyba:
 
         For i = 0 To pocetModulu - 1
 
-            Zalohovat = False
+            ModulVNabidce = False
 
             For j = 0 To cmb_modul.Items.Count - 1
 
                 If cmb_modul.Items.Item(j) = poz_k_start.GetSubKeyNames(i) Then
 
-                    Zalohovat = True
+                    ModulVNabidce = True
 
                 End If
 
             Next
 
-            If Zalohovat = True Then
+            If ModulVNabidce = True Then
 
                 poz_klic_modul.CreateSubKey(poz_k_start.GetSubKeyNames(i))
 
@@ -1620,7 +1620,7 @@ Chyba:
 
     End Sub
 
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         pomString = cmb_profil.Text
         Profily.ShowDialog()
         NaplnProfily()
