@@ -26,10 +26,7 @@ Public Class Form1
 
         Dim poz_klic As RegistryKey
 
-        Dim PravoZapisu As String
-        PravoZapisu = PravoZapisuRegistry()
-
-        Select Case PravoZapisu
+        Select Case PravoZapisuRegistry()
             Case "neni_Vario"
                 MsgBox("Je mi líto, ale na tomto počítači není nainstalováno Vario", MsgBoxStyle.Exclamation)
                 Application.Exit()
@@ -137,7 +134,7 @@ Public Class Form1
 
         Do While dtr_sql_vystup.Read()
 
-            cmb_uzivatel.Items.Add((dtr_sql_vystup.Item(0)))
+            cmb_uzivatel.Items.Add(dtr_sql_vystup.Item(0))
         Loop
         dtr_sql_vystup.Close()
 
@@ -201,7 +198,7 @@ Public Class Form1
                 If PovolovatFirmy = True Then
 
                     If platiDana_firma = True Then        '//Povolovat firmy, platí tam v DB
-                        cmb_firma.Items.Add((dtr_sql_vystupFirmy.Item(0)))
+                        cmb_firma.Items.Add(dtr_sql_vystupFirmy.Item(0))
                     Else
 
                     End If
@@ -209,7 +206,7 @@ Public Class Form1
                     If platiDana_firma = True Then          '//Nepovolovat firmy, platí tam v DB
 
                     Else
-                        cmb_firma.Items.Add((dtr_sql_vystupFirmy.Item(0)))
+                        cmb_firma.Items.Add(dtr_sql_vystupFirmy.Item(0))
                     End If
                 End If
 
@@ -219,7 +216,7 @@ Public Class Form1
                 sql_prikaz_3 = Nothing
 
             Else
-                cmb_firma.Items.Add((dtr_sql_vystupFirmy.Item(0)))
+                cmb_firma.Items.Add(dtr_sql_vystupFirmy.Item(0))
             End If
         Loop
         dtr_sql_vystupFirmy.Close()
@@ -452,7 +449,7 @@ Chyba:
 
             For j = 0 To klicPrenosu.ValueCount - 1
 
-                poz_klic_zaloha.SetValue(CStr(klicPrenosu.GetValueNames(j)), klicPrenosu.GetValue(klicPrenosu.GetValueNames(j)))
+                poz_klic_zaloha.SetValue(klicPrenosu.GetValueNames(j), klicPrenosu.GetValue(klicPrenosu.GetValueNames(j)))
 
             Next
 
@@ -890,7 +887,7 @@ Chyba:
         poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce databáze", True)
         poz_klic.Flush()
         For i = 0 To poz_klic_app.ValueCount - 1
-            poz_klic.SetValue(CStr(poz_klic_app.GetValueNames(i)), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
+            poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
         Next
 
         poz_klic.Close()
@@ -902,7 +899,7 @@ Chyba:
         poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce doplňků", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
-            poz_klic.SetValue(CStr(poz_klic_app.GetValueNames(i)), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
+            poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
         Next
 
         poz_klic.Close()
@@ -914,7 +911,7 @@ Chyba:
         poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce filtrů", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
-            poz_klic.SetValue(CStr(poz_klic_app.GetValueNames(i)), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
+            poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
         Next
 
         poz_klic.Close()
@@ -926,7 +923,7 @@ Chyba:
         poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce licencí", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
-            poz_klic.SetValue(CStr(poz_klic_app.GetValueNames(i)), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
+            poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
         Next
 
         poz_klic.Close()
@@ -938,7 +935,7 @@ Chyba:
         poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce sestav", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
-            poz_klic.SetValue(CStr(poz_klic_app.GetValueNames(i)), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
+            poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
         Next
 
         poz_klic.Close()
@@ -957,7 +954,7 @@ Chyba:
         poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\StartUp (P.A.R.K.)", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
-            poz_klic.SetValue(CStr(poz_klic_app.GetValueNames(i)), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
+            poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
         Next
 
         poz_klic.Close()
@@ -1514,7 +1511,7 @@ Chyba:
 
             For j = 0 To poz_klic.ValueCount - 1
 
-                poz_klic_zaloha.SetValue(CStr(poz_klic.GetValueNames(j)), poz_klic.GetValue(poz_klic.GetValueNames(j)))
+                poz_klic_zaloha.SetValue(poz_klic.GetValueNames(j), poz_klic.GetValue(poz_klic.GetValueNames(j)))
 
             Next
 
@@ -1596,7 +1593,7 @@ Chyba:
 
                 For j = 0 To klicPrenosu.ValueCount - 1
 
-                    klicPuvodni.SetValue(CStr(klicPrenosu.GetValueNames(j)), klicPrenosu.GetValue(klicPrenosu.GetValueNames(j)))
+                    klicPuvodni.SetValue(klicPrenosu.GetValueNames(j), klicPrenosu.GetValue(klicPrenosu.GetValueNames(j)))
                 Next
 
                 klicPrenosu.Close()

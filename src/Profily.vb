@@ -104,8 +104,7 @@ Public Class Profily
             Exit Sub
         End If
         Dim vysledek As Integer = MsgBox("Opravdu chcete založit nový profil podle vyplněných hodnot?", MsgBoxStyle.YesNo)
-        ' 6 is the Yes answer of MsgBox.
-        If vysledek = 6 Then
+        If vysledek = MsgBoxResult.Yes Then
             Dim OtevriRegistr As Microsoft.Win32.RegistryKey
             ' ExistujeProfil also empties the list box, and the reload below refills it.
             If ExistujeProfil() Then

@@ -1,5 +1,4 @@
 Option Explicit On
-Imports System.Data.Odbc
 Imports System.Data
 Imports System.Windows.Forms
 Imports System.Data.OleDb
@@ -8,7 +7,6 @@ Imports Microsoft.Win32.Registry
 Imports Microsoft.Win32.RegistryHive
 Imports Microsoft.Win32.RegistryValueKind
 Imports System.Runtime.InteropServices
-Imports System.Net.Mail
 
 ''' <summary>
 ''' Shared state and registry helpers used across the forms.
