@@ -60,8 +60,8 @@ Public Class Form1
             ZazalohujModuly()
             NaplnModulyUzivatele()
 
-            poz_klic = Registry.CurrentUser.CreateSubKey("Software\\PARK\\EXE")
-            poz_klic = Registry.CurrentUser.OpenSubKey("Software\\PARK\\EXE", True)
+            poz_klic = Registry.CurrentUser.CreateSubKey("Software\PARK\EXE")
+            poz_klic = Registry.CurrentUser.OpenSubKey("Software\PARK\EXE", True)
 
             cmb_firma.Text = poz_klic.GetValue("Aktualni_firma")
             poz_klic.Close()
@@ -96,7 +96,7 @@ Public Class Form1
         Dim poz_klic As Microsoft.Win32.RegistryKey
         Dim pocetProfilu As Integer
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Profily", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Profily", False)
 
         pocetProfilu = poz_klic.GetSubKeyNames.Length()
 
@@ -106,7 +106,7 @@ Public Class Form1
 
         Next i
 
-        poz_klic = Registry.CurrentUser.OpenSubKey("Software\\Altus\\Vario\\11.0\\Profily", False)
+        poz_klic = Registry.CurrentUser.OpenSubKey("Software\Altus\Vario\11.0\Profily", False)
 
         cmb_profil.Text = poz_klic.GetValue("Aktualni_profil")
 
@@ -120,7 +120,7 @@ Public Class Form1
 
         If lbl_datovaSlozka.Visible = True Then Exit Sub
 
-        poz_klic = Registry.CurrentUser.OpenSubKey("Software\\Altus\\Vario\\11.0\\Aplikace\\", False)
+        poz_klic = Registry.CurrentUser.OpenSubKey("Software\Altus\Vario\11.0\Aplikace\", False)
 
         PosledniUzivatel = poz_klic.GetValue("Aktualni_uzivatel")
 
@@ -290,7 +290,7 @@ Chyba:
         Dim objRIniFile As New System.Text.StringBuilder(255)
 
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Profily\\" & cmb_profil.Text, False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Profily\" & cmb_profil.Text, False)
         DatovaSlozka = poz_klic.GetValue("Slozka_Dat")
 
         If Mid(DatovaSlozka, Len(DatovaSlozka), 1) = "\" Then
@@ -301,19 +301,19 @@ Chyba:
 
         DatovaSlozkaDoplnek = DatovaSlozka & "\data_doplnku\"
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Aplikace", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Aplikace", False)
         CestaVario = poz_klic.GetValue("Slozka_Varia")
         poz_klic.Close()
 
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Aplikace\\", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Aplikace\", False)
 
         CestaAccess = poz_klic.GetValue("Slozka_Accessu")
 
 
         poz_klic.Close()
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Aplikace\\", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Aplikace\", False)
 
         GetPrivateProfileString("Vario", "Release", "0", objRIniFile, 255, DatovaSlozka & "\vario.ini")
 
@@ -325,7 +325,7 @@ Chyba:
 
         poz_klic.Close()
 
-        poz_klic = Registry.CurrentUser.OpenSubKey("Software\\Altus\\Vario\\11.0\\Aplikace\\", True)
+        poz_klic = Registry.CurrentUser.OpenSubKey("Software\Altus\Vario\11.0\Aplikace\", True)
 
         If poz_klic.GetValue("VerzeExe") = Nothing Then
 
@@ -363,7 +363,7 @@ Chyba:
 
                     Next
 
-                    poz_klic = Registry.CurrentUser.OpenSubKey("Software\\Altus\\Vario\\11.0\\Aplikace\\", True)
+                    poz_klic = Registry.CurrentUser.OpenSubKey("Software\Altus\Vario\11.0\Aplikace\", True)
 
                     poz_klic.SetValue("VerzeExe", CStr(VerzeVarioData))
 
@@ -371,7 +371,7 @@ Chyba:
 
                     On Error Resume Next
 
-                    poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Aplikace\\", True)
+                    poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Aplikace\", True)
 
                     poz_klic.SetValue("Verze", CStr(VerzeVarioData))
 
@@ -411,8 +411,8 @@ Chyba:
 
         If PravoZapisuDoRegistru = False Then Exit Sub
 
-        poz_klic_start_puvodni = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly", False)
-        poz_klic_Vario_11 = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0", True)
+        poz_klic_start_puvodni = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly", False)
+        poz_klic_Vario_11 = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0", True)
 
         pocetModulu = poz_klic_Vario_11.SubKeyCount
 
@@ -431,21 +431,21 @@ Chyba:
         End If
 
         poz_klic_Vario_11.Close()
-        poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly_ZALOHA", True)
+        poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly_ZALOHA", True)
 
         pocetModulu = poz_klic_start_puvodni.SubKeyCount
 
         For i = 0 To pocetModulu - 1
 
-            poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly_ZALOHA", True)
+            poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly_ZALOHA", True)
 
             poz_klic_zaloha.CreateSubKey(poz_klic_start_puvodni.GetSubKeyNames(i))
 
             poz_klic_zaloha.Close()
 
-            poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly_ZALOHA\\" & poz_klic_start_puvodni.GetSubKeyNames(i), True)
+            poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly_ZALOHA\" & poz_klic_start_puvodni.GetSubKeyNames(i), True)
 
-            klicPrenosu = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly\\" & poz_klic_start_puvodni.GetSubKeyNames(i), False)
+            klicPrenosu = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly\" & poz_klic_start_puvodni.GetSubKeyNames(i), False)
 
             For j = 0 To klicPrenosu.ValueCount - 1
 
@@ -492,11 +492,11 @@ Chyba:
 
         If cmb_firma.Text = "" Then Exit Sub
 
-        poz_klic = Registry.CurrentUser.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly", False)
+        poz_klic = Registry.CurrentUser.OpenSubKey("Software\Altus\Vario\11.0\Moduly", False)
         vychoziModul_pokus = poz_klic.GetValue("Aktualni_modul")
         poz_klic.Close()
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly_ZALOHA", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly_ZALOHA", False)
 
         Dim pocetModulu As Integer
 
@@ -716,18 +716,18 @@ Chyba:
         ZazalohujDoplnky()
         ObnovDoplnky()
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly\\" & cmb_modul.Text, False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly\" & cmb_modul.Text, False)
         cestaModulu = poz_klic.GetValue("Aplikace")
         poz_klic.Close()
 
-        poz_klic = Registry.CurrentUser.CreateSubKey("Software\\PARK\\EXE")
-        poz_klic = Registry.CurrentUser.OpenSubKey("Software\\PARK\\EXE", True)
+        poz_klic = Registry.CurrentUser.CreateSubKey("Software\PARK\EXE")
+        poz_klic = Registry.CurrentUser.OpenSubKey("Software\PARK\EXE", True)
         poz_klic.SetValue("Aktualni_firma", cmb_firma.Text)
         poz_klic.Close()
 
-        If ExistujeCestaRegistru("HKLM", "Software\\Altus\\Vario", Replace(cmb_uzivatel.Text, " ", "_")) Then
+        If ExistujeCestaRegistru("HKLM", "Software\Altus\Vario", Replace(cmb_uzivatel.Text, " ", "_")) Then
 
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario", True)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario", True)
 
             poz_klic.DeleteSubKeyTree(Replace(cmb_uzivatel.Text, " ", "_"))
 
@@ -736,7 +736,7 @@ Chyba:
         End If
 
         If ExistujeCestaRegistru("HKLM", "Software\Microsoft\Office\11.0\Access\Profiles", Replace(cmb_uzivatel.Text, " ", "_")) Then
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\11.0\\Access\\Profiles", True)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Office\11.0\Access\Profiles", True)
 
             poz_klic.DeleteValue(Replace(cmb_uzivatel.Text, " ", "_"))
 
@@ -744,7 +744,7 @@ Chyba:
         End If
 
         If ExistujeCestaRegistru("HKLM", "Software\Microsoft\Office\10.0\Access\Profiles", Replace(cmb_uzivatel.Text, " ", "_")) Then
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\10.0\\Access\\Profiles", True)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Office\10.0\Access\Profiles", True)
 
             poz_klic.DeleteValue(Replace(cmb_uzivatel.Text, " ", "_"))
 
@@ -752,14 +752,14 @@ Chyba:
         End If
 
         If ExistujeCestaRegistru("HKLM", "Software\Microsoft\Office\9.0\Access\Profiles", Replace(cmb_uzivatel.Text, " ", "_")) Then
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\9.0\\Access\\Profiles", True)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Office\9.0\Access\Profiles", True)
 
             poz_klic.DeleteValue(Replace(cmb_uzivatel.Text, " ", "_"))
 
             poz_klic.Close()
         End If
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\11.0\\Access\\Profiles", True)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Office\11.0\Access\Profiles", True)
 
         poz_klic.SetValue(Replace(cmb_uzivatel.Text, " ", "_"), "SOFTWARE\Altus\Vario\" & Replace(cmb_uzivatel.Text, " ", "_"))
 
@@ -767,7 +767,7 @@ Chyba:
 
         If ExistujeCestaRegistru("HKLM", "Software\Microsoft\Office", "11.0") Then
 
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\11.0\\Access\\Profiles", True)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Office\11.0\Access\Profiles", True)
 
             poz_klic.SetValue(Replace(cmb_uzivatel.Text, " ", "_"), "SOFTWARE\Altus\Vario\" & Replace(cmb_uzivatel.Text, " ", "_"))
 
@@ -777,7 +777,7 @@ Chyba:
 
         If ExistujeCestaRegistru("HKLM", "Software\Microsoft\Office", "10.0") Then
 
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Microsoft\\Office\\10.0\\Access\\Profiles", True)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Office\10.0\Access\Profiles", True)
 
             poz_klic.SetValue(Replace(cmb_uzivatel.Text, " ", "_"), "SOFTWARE\Altus\Vario\" & Replace(cmb_uzivatel.Text, " ", "_"))
 
@@ -788,9 +788,9 @@ Chyba:
         PripojeniMDWVario.Close()
         PripojeniMDWPark.Close()
 
-        ZkopirujKlicRegistru("Software\\Altus\\Vario", "11.0", Replace(cmb_uzivatel.Text, " ", "_"))
+        ZkopirujKlicRegistru("Software\Altus\Vario", "11.0", Replace(cmb_uzivatel.Text, " ", "_"))
 
-        poz_klic = Registry.CurrentUser.OpenSubKey("Software\\Altus\\Vario\\11.0\\Aplikace\\", True)
+        poz_klic = Registry.CurrentUser.OpenSubKey("Software\Altus\Vario\11.0\Aplikace\", True)
         poz_klic.SetValue("Aktualni_uzivatel", cmb_uzivatel.Text)
 
         If txt_heslo.Text <> "" Then
@@ -848,7 +848,7 @@ Chyba:
 
         nova_verze_soubor = "0"
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0", True)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0", True)
 
         poz_klic.DeleteSubKeyTree("Menu Add-Ins")
 
@@ -856,7 +856,7 @@ Chyba:
 
         poz_klic.Close()
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0", True)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0", True)
 
         On Error Resume Next
 
@@ -868,7 +868,7 @@ Chyba:
 
         poz_klic.Close()
 
-        poz_klic_menu = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins", True)
+        poz_klic_menu = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins", True)
 
         poz_klic_menu.CreateSubKey("Správce databáze")
         poz_klic_menu.CreateSubKey("Správce doplňků")
@@ -883,8 +883,8 @@ Chyba:
         lbl_aktualizace.Visible = True
         lbl_aktualizace.Text = "Obnovuji doplněk Správce databáze"
 
-        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA\\Správce databáze", False)
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce databáze", True)
+        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA\Správce databáze", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins\Správce databáze", True)
         poz_klic.Flush()
         For i = 0 To poz_klic_app.ValueCount - 1
             poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
@@ -895,8 +895,8 @@ Chyba:
 
         lbl_aktualizace.Text = "Obnovuji doplněk Správce doplňků"
 
-        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA\\Správce doplňků", False)
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce doplňků", True)
+        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA\Správce doplňků", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins\Správce doplňků", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
             poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
@@ -907,8 +907,8 @@ Chyba:
 
         lbl_aktualizace.Text = "Obnovuji doplněk Správce filtrů"
 
-        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA\\Správce filtrů", False)
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce filtrů", True)
+        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA\Správce filtrů", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins\Správce filtrů", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
             poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
@@ -919,8 +919,8 @@ Chyba:
 
         lbl_aktualizace.Text = "Obnovuji doplněk Správce licencí"
 
-        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA\\Správce licencí", False)
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce licencí", True)
+        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA\Správce licencí", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins\Správce licencí", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
             poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
@@ -931,8 +931,8 @@ Chyba:
 
         lbl_aktualizace.Text = "Obnovuji doplněk Správce sestav"
 
-        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA\\Správce sestav", False)
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\Správce sestav", True)
+        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA\Správce sestav", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins\Správce sestav", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
             poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
@@ -944,14 +944,14 @@ Chyba:
         lbl_aktualizace.Text = "Obnovuji doplněk StartUp"
         If chb_bez_doplnku.Checked = True Then Exit Sub
 
-        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA\\StartUp (P.A.R.K.)", False)
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins", True)
+        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA\StartUp (P.A.R.K.)", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins", True)
 
         poz_klic.CreateSubKey("StartUp (P.A.R.K.)")
 
         poz_klic.Close()
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\StartUp (P.A.R.K.)", True)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins\StartUp (P.A.R.K.)", True)
 
         For i = 0 To poz_klic_app.ValueCount - 1
             poz_klic.SetValue(poz_klic_app.GetValueNames(i), poz_klic_app.GetValue(poz_klic_app.GetValueNames(i)))
@@ -960,14 +960,14 @@ Chyba:
         poz_klic.Close()
         poz_klic_app.Close()
 
-        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins_ZALOHA\\StartUp (P.A.R.K.)", False)
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins", True)
+        poz_klic_app = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Vario Add-Ins_ZALOHA\StartUp (P.A.R.K.)", False)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Vario Add-Ins", True)
 
         poz_klic.CreateSubKey("StartUp (P.A.R.K.)")
 
         poz_klic.Close()
 
-        poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins\\StartUp (P.A.R.K.)", True)
+        poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Vario Add-Ins\StartUp (P.A.R.K.)", True)
 
         poz_klic.SetValue("Library", CestaVario & "\dk_startup.mda")
 
@@ -988,7 +988,7 @@ Chyba:
         dtr_sql_vystup.Close()
 
         info = New DirectoryInfo(SlozkaDoplnku)
-        poz_klic_2 = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0", True)
+        poz_klic_2 = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0", True)
 
         '///Zjistím, jestli se nemají aktualizovat všichni uživatelé nebo jen jeden
 
@@ -1364,25 +1364,25 @@ dalsiCast2000:
 
                         If MenuDoplnekZalozen = False Then
 
-                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins", True)
+                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins", True)
                             poz_klic.CreateSubKey(dtr_sql_vystup.Item(0))
                             poz_klic.Close()
                             MenuDoplnekZalozen = True
 
                             '//zaloha registru
 
-                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA", True)
+                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA", True)
                             poz_klic.CreateSubKey(dtr_sql_vystup.Item(0))
                             poz_klic.Close()
                         End If
                         If dtr_sql_vystup_app.Item(1) = 1 Then
-                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\" & dtr_sql_vystup.Item(0), True)
+                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins\" & dtr_sql_vystup.Item(0), True)
 
                             poz_klic.SetValue(CStr(dtr_sql_vystup_app.Item(2)), Replace(dtr_sql_vystup_app.Item(3), "|ACCDIR", CestaVario))
 
                             poz_klic.Close()
 
-                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA\\" & dtr_sql_vystup.Item(0), True)
+                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA\" & dtr_sql_vystup.Item(0), True)
 
                             poz_klic.SetValue(CStr(dtr_sql_vystup_app.Item(2)), Replace(dtr_sql_vystup_app.Item(3), "|ACCDIR", CestaVario))
 
@@ -1395,31 +1395,31 @@ dalsiCast2000:
 
                         If VarioDoplnekZalozen = False Then
 
-                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins", True)
+                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Vario Add-Ins", True)
                             poz_klic.CreateSubKey(dtr_sql_vystup.Item(0))
                             poz_klic.Close()
 
                             VarioDoplnekZalozen = True
-                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins\\" & dtr_sql_vystup.Item(0), True)
+                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Vario Add-Ins\" & dtr_sql_vystup.Item(0), True)
                             poz_klic.SetValue("Library", CestaVario & "\" & dtr_sql_vystup.Item(1))
 
                             poz_klic.Close()
 
                             '// kopie v záloze
 
-                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins_ZALOHA", True)
+                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Vario Add-Ins_ZALOHA", True)
                             poz_klic.CreateSubKey(dtr_sql_vystup.Item(0))
                             poz_klic.Close()
 
                             VarioDoplnekZalozen = True
 
-                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins_ZALOHA\\" & dtr_sql_vystup.Item(0), True)
+                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Vario Add-Ins_ZALOHA\" & dtr_sql_vystup.Item(0), True)
                             poz_klic.SetValue("Library", CestaVario & "\" & dtr_sql_vystup.Item(1))
 
                             poz_klic.Close()
 
                         Else
-                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins\\" & dtr_sql_vystup.Item(0), True)
+                            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Vario Add-Ins\" & dtr_sql_vystup.Item(0), True)
                             poz_klic.SetValue("Library", CestaVario & "\" & dtr_sql_vystup.Item(1))
 
                             poz_klic.Close()
@@ -1472,8 +1472,8 @@ Chyba:
         Dim ZalohaExistuje As Boolean
 
 
-        poz_klic_menu = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins", False)
-        poz_vario = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0", True)
+        poz_klic_menu = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins", False)
+        poz_vario = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0", True)
 
         pocetPodklicu = poz_vario.SubKeyCount
 
@@ -1493,21 +1493,21 @@ Chyba:
         End If
 
         poz_vario.Close()
-        poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA", True)
+        poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA", True)
 
         pocetPodklicu = poz_klic_menu.SubKeyCount
 
         For i = 0 To pocetPodklicu - 1
 
-            poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA", True)
+            poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA", True)
 
             poz_klic_zaloha.CreateSubKey(poz_klic_menu.GetSubKeyNames(i))
 
             poz_klic_zaloha.Close()
 
-            poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins_ZALOHA\\" & poz_klic_menu.GetSubKeyNames(i), True)
+            poz_klic_zaloha = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins_ZALOHA\" & poz_klic_menu.GetSubKeyNames(i), True)
 
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Menu Add-Ins\\" & poz_klic_menu.GetSubKeyNames(i), False)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Menu Add-Ins\" & poz_klic_menu.GetSubKeyNames(i), False)
 
             For j = 0 To poz_klic.ValueCount - 1
 
@@ -1535,11 +1535,11 @@ Chyba:
 
         Dim poz_klic As Microsoft.Win32.RegistryKey
 
-        poz_klic = Registry.CurrentUser.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly", True)
+        poz_klic = Registry.CurrentUser.OpenSubKey("Software\Altus\Vario\11.0\Moduly", True)
         poz_klic.SetValue("Aktualni_modul", cmb_modul.Text)
         poz_klic.Close()
 
-        poz_klic = Registry.CurrentUser.OpenSubKey("Software\\Altus\\Vario\\11.0\\Profily", True)
+        poz_klic = Registry.CurrentUser.OpenSubKey("Software\Altus\Vario\11.0\Profily", True)
         poz_klic.SetValue("Aktualni_profil", cmb_profil.Text)
         poz_klic.Close()
 
@@ -1555,17 +1555,17 @@ Chyba:
         Dim j As Integer
 
 
-        poz_k_start = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly_zaloha", False)
+        poz_k_start = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly_zaloha", False)
         pocetModulu = poz_k_start.SubKeyCount
 
-        poz_klic_modul = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0", True)
+        poz_klic_modul = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0", True)
 
         poz_klic_modul.DeleteSubKeyTree("Moduly")
 
         poz_klic_modul.CreateSubKey("Moduly")
         poz_klic_modul.Close()
 
-        poz_klic_modul = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly", True)
+        poz_klic_modul = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly", True)
 
         For i = 0 To pocetModulu - 1
 
@@ -1585,11 +1585,11 @@ Chyba:
 
                 poz_klic_modul.CreateSubKey(poz_k_start.GetSubKeyNames(i))
 
-                klicPrenosu = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly_Zaloha\\" & poz_k_start.GetSubKeyNames(i), True)
+                klicPrenosu = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly_Zaloha\" & poz_k_start.GetSubKeyNames(i), True)
 
                 Dim klicPuvodni As Microsoft.Win32.RegistryKey
 
-                klicPuvodni = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Moduly\\" & poz_k_start.GetSubKeyNames(i), True)
+                klicPuvodni = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Moduly\" & poz_k_start.GetSubKeyNames(i), True)
 
                 For j = 0 To klicPrenosu.ValueCount - 1
 
@@ -1715,7 +1715,7 @@ Chyba:
 
         Do While selectDataReader.Read()
 
-            poz_klic = Registry.LocalMachine.OpenSubKey("Software\\Altus\\Vario\\11.0\\Vario Add-Ins\\" & selectDataReader.Item(0), False)
+            poz_klic = Registry.LocalMachine.OpenSubKey("Software\Altus\Vario\11.0\Vario Add-Ins\" & selectDataReader.Item(0), False)
 
             On Error Resume Next
 
